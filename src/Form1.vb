@@ -125,7 +125,7 @@ Public Class Form1
     End Sub
     Private Sub CountUp()
         Dim setProgress As New SetProgressValueDelegate(AddressOf SetProgressValue)
-        Dim threadCompleted As New ThreadCompletedDelegate(AddressOf ThreadCompleted)
+        Dim threadCompleted As New ThreadCompletedDelegate(AddressOf Me.ThreadCompleted)
         Button1_Click_shori(setProgress)
         ' Button1_Click_shori catches its own errors and returns, so this is reached and Button1
         ' is re-enabled after a failure too.
@@ -145,9 +145,8 @@ Public Class Form1
         Dim intCnt As Integer = 0
         ResetStart()
         Me.TextBox1.Text.Replace(vbLf, "")
-        ' Splitting on CR and then dropping LF from each piece handles both CRLF and CR-only line
-        ' ends.
-        For Each Line As String In Me.TextBox2.Text.Split(vbCr)
+        ' The same lines that ProgressBar1.Maximum counts, whether they end in CRLF, CR or LF.
+        For Each Line As String In Me.TextBox2.Lines
             intCnt += 1
 
             ' Invoke waits until the UI thread has shown the count; every piece is counted,

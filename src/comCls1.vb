@@ -12,14 +12,14 @@ Public Class comCls1
     '//////////////////////////////////////
     'INIファイルをセット
     Public Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" Alias "WritePrivateProfileStringA" _
-    (ByVal lpAppName As String, ByVal lpKeyName As String, _
-     ByVal lpString As String, ByVal lpFileName As String) As Integer
+    (<MarshalAs(UnmanagedType.LPStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _
+     <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
     'INIファイルを読出し
     Public Declare Function GetPrivateProfileString Lib "KERNEL32.DLL" Alias "GetPrivateProfileStringA" _
-    (ByVal lpAppName As String, ByVal lpKeyName As String, _
-     ByVal lpDefault As String, ByVal lpReturnedString As String, _
-     ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+    (<MarshalAs(UnmanagedType.LPStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, _
+     <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, ByVal lpReturnedString As String, _
+     ByVal nSize As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
 
     '//////////////////////////////////////
