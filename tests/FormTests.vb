@@ -99,7 +99,13 @@ Public Class FormTests
             Dim message As String = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
             box.BeginInvoke(New MethodInvoker(AddressOf box.Close))
             PumpUntil(Function() FindIn(form, "Button1").Enabled)
-            Assert.StartsWith("13 ", message)
+            Dim expected As String = ""
+            Try
+                Dim width As Integer = CInt("x")
+            Catch ex As InvalidCastException
+                expected = "13 " & ex.Message
+            End Try
+            Assert.Equal(expected, message)
             Assert.True(FindIn(form, "Button1").Enabled)
         End Using
     End Sub
