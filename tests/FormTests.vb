@@ -38,6 +38,11 @@ Public Class FormTests
         Return FindIn(form, "TextBox1").Text
     End Function
 
+    ''' <summary>The text of Mono's message box, kept in its field msgbox_text.</summary>
+    Private Shared Function MessageText(box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+    End Function
+
     Private Shared Function Lines(ParamArray texts As String()) As String
         Return String.Join(vbCrLf, texts) & vbCrLf
     End Function
@@ -95,8 +100,7 @@ Public Class FormTests
             DirectCast(FindIn(form, "Button1"), Button).PerformClick()
             PumpUntil(Function() Application.OpenForms.Count > 1)
             Dim box As Form = Application.OpenForms(Application.OpenForms.Count - 1)
-            ' The text of Mono's message box is in its field msgbox_text.
-            Dim message As String = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+            Dim message As String = MessageText(box)
             box.BeginInvoke(New MethodInvoker(AddressOf box.Close))
             PumpUntil(Function() FindIn(form, "Button1").Enabled)
             Dim expected As String = ""
@@ -138,13 +142,12 @@ Public Class FormTests
             AddHandler answer.Tick, Sub()
                                         Dim box As Form = Application.OpenForms(Application.OpenForms.Count - 1)
                                         If box Is form Then Return
-                                        Dim buttons As List(Of Button) = box.Controls.OfType(Of Button)().ToList()
                                         Dim nameBox As ComboBox = box.Controls.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.Text = "kag_kas_シナリオ編集.txt")
                                         If nameBox IsNot Nothing Then
                                             nameBox.Text = path
-                                            box.BeginInvoke(New MethodInvoker(AddressOf buttons.First(Function(b) b.Text = "Save").PerformClick))
+                                            box.BeginInvoke(New MethodInvoker(AddressOf box.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick))
                                         ElseIf box.AcceptButton IsNot Nothing Then
-                                            shown = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                            shown = MessageText(box)
                                             box.BeginInvoke(New MethodInvoker(AddressOf DirectCast(box.AcceptButton, Button).PerformClick))
                                         End If
                                     End Sub
