@@ -60,7 +60,7 @@ int GetPrivateProfileStringA(const char *app, const char *key, const char *def,
                              char *ret, int size, const char *file)
 {
     char *text = read_file(file), *line, *next;
-    const char *value = def ? def : "";
+    const char *value = def ? def : "", *found;
     int in = 0, n;
     if (size <= 0) {
         free(text);
@@ -68,8 +68,8 @@ int GetPrivateProfileStringA(const char *app, const char *key, const char *def,
     }
     for (line = text; line; line = next) {
         if ((next = strchr(line, '\n'))) *next++ = '\0';
-        if (!header(line, app, &in) && in && value_of(line, key)) {
-            value = value_of(line, key);
+        if (!header(line, app, &in) && in && (found = value_of(line, key))) {
+            value = found;
             break;
         }
     }
