@@ -124,12 +124,12 @@ Public Class comCls1
         Dim webPath As New Uri(strCurrent)
         Dim netPath As New Uri(webPath, strAbsPath)
 
-        strResult = webPath.MakeRelativeUri(netPath).ToString
+        strResult = webPath.MakeRelativeUri(netPath).OriginalString
 
         Console.WriteLine(webPath.MakeRelativeUri(netPath).ToString)
 
-        ' MakeRelativeUri escapes characters and uses "/". For example, "sub%20dir/a.txt" becomes
-        ' "sub dir\a.txt".
+        ' MakeRelativeUri escapes characters and uses "/"; its original string keeps the escapes, which
+        ' ToString would undo for non-ASCII text. For example, "sub%20dir/a.txt" becomes "sub dir\a.txt".
         strResult = UrlDecode(strResult, System.Text.Encoding.UTF8).Replace("/"c, "\"c)
 
         Return strResult
@@ -166,7 +166,7 @@ Public Class comCls1
 
     Public Shared Function UrlDecode(ByVal s As String, ByVal enc As Encoding) As String
         Dim i As Integer
-        Dim buff() As Byte = Nothing
+        Dim buff() As Byte = {}
         Dim tmpchar As Char
         Dim tmpbyte As Byte
 

@@ -27,6 +27,8 @@ Public Class ComCls1Tests
     <Fact>
     Public Sub GetSoutaiPathDecodesAndUsesBackslashes()
         Assert.Equal("sub dir\b.txt", comCls1.getSoutaiPath("/tmp/a/", "/tmp/a/sub dir/b.txt"))
+        Assert.Equal("章\b.txt", comCls1.getSoutaiPath("/tmp/a/", "/tmp/a/章/b.txt"))
+        Assert.Equal("", comCls1.getSoutaiPath("/tmp/a/", "/tmp/a/"))
     End Sub
 
     <Fact>
