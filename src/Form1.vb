@@ -29,8 +29,8 @@ Public Class Form1
     End Sub
     Private Sub ResetStart()
         ' Non-numeric grid sizes make CInt throw, which errproc in Button1_Click_shori reports.
-        intWmoji = CInt(TextWmoji.Text)
-        intHmoji = CInt(TextHmoji.Text)
+        intWmoji = CInt(OnUiThread(TextWmoji, Function(txt) txt.Text))
+        intHmoji = CInt(OnUiThread(TextHmoji, Function(txt) txt.Text))
         intGokei = intHmoji * intWmoji
         intCrrentCnt = 0
 
@@ -54,6 +54,12 @@ Public Class Form1
 
         End If
     End Sub
+    ''' <summary>
+    ''' Reads controls for the worker on the UI thread, the only thread that may touch them.
+    ''' </summary>
+    Private Function OnUiThread(Of T)(ByVal txt As TextBox, ByVal read As Func(Of TextBox, T)) As T
+        Return DirectCast(Me.Invoke(read, txt), T)
+    End Function
     Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         EndTask()
     End Sub
@@ -94,10 +100,9 @@ Public Class Form1
     End Function
     Private Function checkLineMusi(ByVal str As String, ByVal strTargetReg As String) As Boolean
         Dim isHit As Boolean = False
-        ' An empty entry, including an empty field or a trailing comma, is an empty pattern that
-        ' matches every line, so every line is skipped.
+        ' An empty entry, such as an empty field or a trailing comma, is no pattern and skips nothing.
         For Each str2 As String In strTargetReg.Split(",")
-            If checkRegHit(str, str2) = True Then
+            If str2 <> "" AndAlso checkRegHit(str, str2) = True Then
                 isHit = True
             Else
                 '何もしない
@@ -144,9 +149,9 @@ Public Class Form1
         On Error GoTo errproc
         Dim intCnt As Integer = 0
         ResetStart()
-        Me.TextBox1.Text.Replace(vbLf, "")
+        OnUiThread(TextBox1, Function(txt) txt.Text).Replace(vbLf, "")
         ' The same lines that ProgressBar1.Maximum counts, whether they end in CRLF, CR or LF.
-        For Each Line As String In Me.TextBox2.Lines
+        For Each Line As String In OnUiThread(TextBox2, Function(txt) txt.Lines)
             intCnt += 1
 
             ' Invoke waits until the UI thread has shown the count; every piece is counted,
@@ -154,21 +159,21 @@ Public Class Form1
             Me.Invoke(obj, intCnt)
 
             Line = Line.Replace(vbLf, "")
-            If checkLineMusi(Line, txtLineMusi.Text) = True Then
+            If checkLineMusi(Line, OnUiThread(txtLineMusi, Function(txt) txt.Text)) = True Then
                 Continue For
             Else
-                ' Every entry must be non-empty: String.Replace throws on an empty search string,
-                ' which ends the run through errproc.
-                For Each Musi As String In txtMusi.Text.Split(",")
-                    Line = Line.Replace(Musi, "")
+                ' An empty entry removes nothing (String.Replace throws on an empty search string).
+                For Each Musi As String In OnUiThread(txtMusi, Function(txt) txt.Text).Split(",")
+                    If Musi <> "" Then Line = Line.Replace(Musi, "")
                 Next
 
                 If Line.Length = 0 Then
                 Else
-                    If Line.IndexOf(txt改項check.Text) <> -1 Then
+                    ' An empty reset marker marks nothing.
+                    If OnUiThread(txt改項check, Function(txt) txt.Text) <> "" AndAlso Line.IndexOf(OnUiThread(txt改項check, Function(txt) txt.Text)) <> -1 Then
                         Dim intCntCurrent As Integer() = {0, 1}
                         Dim strCheckList As String = _
-                            txt改項check.Text.Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]")
+                            OnUiThread(txt改項check, Function(txt) txt.Text).Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]")
                         ' Each text before an occurrence of the marker becomes one page.
                         Dim collect As System.Text.RegularExpressions.MatchCollection = System.Text.RegularExpressions.Regex.Matches(Line, "(.*?)" & strCheckList)
                         For Each M As System.Text.RegularExpressions.Match In collect
@@ -176,7 +181,7 @@ Public Class Form1
                         Next
 
                         intCrrentCnt = 0
-                        collect = System.Text.RegularExpressions.Regex.Matches(Line, strCheckList & "([^" & strCheckList & "]+)$")
+                        collect = System.Text.RegularExpressions.Regex.Matches(Line, strCheckList & "((?:(?!" & strCheckList & ").)+)$")
                         For Each M As System.Text.RegularExpressions.Match In collect
                             If M.Groups.Item(1).Value <> "" Then
                                 SetTextReg(M.Groups.Item(1).Value)
@@ -301,10 +306,10 @@ errproc:
         Select Case intType
             Case type_A.改行
                 Target = regTargetForAll
-                Rep = txt改行.Text
+                Rep = OnUiThread(txt改行, Function(txt) txt.Text)
             Case type_A.改項
                 Target = regTargetForAll
-                Rep = txt改項.Text
+                Rep = OnUiThread(txt改項, Function(txt) txt.Text)
         End Select
 
 
@@ -408,6 +413,9 @@ errproc:
         fileOutSJis.Close()
 
 errproc:
+        If Err.Number <> 0 Then
+            MsgBox(Err.Number & " " & Err.Description)
+        End If
         If fileOutSJis IsNot Nothing Then
             fileOutSJis.Close()
         End If

@@ -88,8 +88,13 @@ Public Class FormTests
     <Fact>
     Public Sub IgnoreRulesAndResetMarker()
         Using form As Form1 = ShowForm()
-            Assert.Equal(Lines("ab@r", "@pcm", "cdefg@pcm", "hi@pcm", "jk@r"),
-                         Convert(form, String.Join(vbLf, ";skipped", "a@rb", "@r", "cdefg@pcmhi@pcmjk")))
+            Assert.Equal(Lines("ab@r", "@pcm", "cdefg@pcm", "hi@pcm", "jk@r", "a@pcm", "map@r"),
+                         Convert(form, String.Join(vbLf, ";skipped", "a@rb", "@r", "cdefg@pcmhi@pcmjk", "a@pcmmap")))
+            ' Empty 無視, 行無視 and リセット settings remove, skip and mark nothing.
+            For Each name As String In {"txtMusi", "txtLineMusi", "txt改項check"}
+                FindIn(form, name).Text = ""
+            Next
+            Assert.Equal(Lines("a@pcmb@r", ";c@r"), Convert(form, "a@pcmb" & vbLf & ";c", "30", "10"))
         End Using
     End Sub
 
@@ -154,10 +159,14 @@ Public Class FormTests
             answer.Start()
             FindIn(form, "TextBox1").Text = "シナリオ@r" & vbCrLf
             DirectCast(FindIn(form, "btnOutFile"), Button).PerformClick()
-            answer.Stop()
             Assert.Equal(path, shown)
             Assert.Equal(Text.Encoding.GetEncoding("shift_jis").GetBytes("シナリオ@r" & vbCrLf), IO.File.ReadAllBytes(path))
             Assert.Equal("シナリオ@r" & vbCrLf, Clipboard.GetText())
+            ' A target that cannot be written gives the error in a message box.
+            path = "/proc/" & IO.Path.GetFileName(path)
+            DirectCast(FindIn(form, "btnOutFile"), Button).PerformClick()
+            answer.Stop()
+            Assert.EndsWith(" " & Record.Exception(Sub() IO.File.WriteAllText(path, "")).Message, shown)
         End Using
     End Sub
 
