@@ -170,10 +170,11 @@ Public Class Form1
                 If Line.Length = 0 Then
                 Else
                     ' An empty reset marker marks nothing.
-                    If OnUiThread(txt改項check, Function(txt) txt.Text) <> "" AndAlso Line.IndexOf(OnUiThread(txt改項check, Function(txt) txt.Text)) <> -1 Then
+                    Dim strCheck As String = OnUiThread(txt改項check, Function(txt) txt.Text)
+                    If strCheck <> "" AndAlso Line.IndexOf(strCheck) <> -1 Then
                         Dim intCntCurrent As Integer() = {0, 1}
                         Dim strCheckList As String = _
-                            OnUiThread(txt改項check, Function(txt) txt.Text).Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]")
+                            strCheck.Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]")
                         ' Each text before an occurrence of the marker becomes one page.
                         Dim collect As System.Text.RegularExpressions.MatchCollection = System.Text.RegularExpressions.Regex.Matches(Line, "(.*?)" & strCheckList)
                         For Each M As System.Text.RegularExpressions.Match In collect
