@@ -172,7 +172,6 @@ Public Class Form1
                     ' An empty reset marker marks nothing.
                     Dim strCheck As String = OnUiThread(txt改項check, Function(txt) txt.Text)
                     If strCheck <> "" AndAlso Line.IndexOf(strCheck) <> -1 Then
-                        Dim intCntCurrent As Integer() = {0, 1}
                         Dim strCheckList As String = _
                             strCheck.Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]")
                         ' Each text before an occurrence of the marker becomes one page.
@@ -206,11 +205,11 @@ errproc:
 
         ' Each segment before the reset marker ends its own page, so the counter is always 0
         ' afterwards.
-        If CBool(1) = ((intCrrentCnt + intMojiSu) > intGokei) Then
+        If intCrrentCnt + intMojiSu > intGokei Then
             intCrrentCnt = 0
             SetText(1, TextBox1, textReplace(type_A.改項, "") + strBr)
 
-            If CBool(1) = (intMojiSu > intGokei) Then
+            If intMojiSu > intGokei Then
                 ' %Length% is the raw character count, not the rounded cells; %Goukei% is the
                 ' capacity, %PCM% the bare page-break tag, %HONBUN% the line and %N% a CRLF.
                 Dim strErr As String = strErrBun.Replace("%Length%", strTargetL.Length) _
@@ -237,13 +236,13 @@ errproc:
         ' intGokei is the page capacity in cells. With 30 by 10 it is 300; five 45-character lines
         ' take 60 cells each, and the fifth reaches exactly 300, so it goes out with the
         ' page-break tag and the count restarts.
-        If CBool(1) = ((intCrrentCnt + intMojiSu) > intGokei) Then
+        If intCrrentCnt + intMojiSu > intGokei Then
             intCrrentCnt = 0
             SetText(1, TextBox1, textReplace(type_A.改項, "") + strBr)
 
             ' Even alone on a fresh page the line does not fit, so only the error text is written
             ' and the line's cells are not counted.
-            If CBool(1) = (intMojiSu > intGokei) Then
+            If intMojiSu > intGokei Then
                 Dim strErr As String = strErrBun.Replace("%Length%", strTargetL.Length) _
                     .Replace("%Goukei%", intGokei) _
                     .Replace("%PCM%", textReplace(type_A.改項, "")) _
@@ -257,7 +256,7 @@ errproc:
                 SetText(1, TextBox1, textReplace(type_A.改行, strTargetL) + strBr)
             End If
 
-        ElseIf CBool(1) = ((intCrrentCnt + intMojiSu) = intGokei) Then
+        ElseIf intCrrentCnt + intMojiSu = intGokei Then
             intCrrentCnt = 0
 
             SetText(1, TextBox1, textReplace(type_A.改項, strTargetL) + strBr)
@@ -270,11 +269,11 @@ errproc:
     Private Sub SetTextRegSS(ByVal strTargetL As String, ByVal intTpye As Integer)
         Dim intMojiSu As Integer = GetMojiSu(strTargetL)
 
-        If CBool(1) = ((intCrrentCnt + intMojiSu) > intGokei) Then
+        If intCrrentCnt + intMojiSu > intGokei Then
             SetText(1, TextBox1, textReplace(type_A.改項, "") + strBr)
             intCrrentCnt = 0
 
-            If CBool(1) = (intMojiSu > intGokei) Then
+            If intMojiSu > intGokei Then
                 Dim strErr As String = textReplace(type_A.改項, "") _
                     & "★★★★要修正行：★文字数：" _
                     & strTargetL.Length _
@@ -328,14 +327,14 @@ errproc:
         str = str.Replace(vbLf, "")
         ' Rounds the length up to whole rows of the grid width. With width 30, 31 characters give
         ' 2 rows, so 60 cells; 30 characters give 30 cells. A width of 0 raises a division error.
-        Dim intGyousu As Integer = CInt(str.Length \ intWmoji)
-        If CBool(0) <> (str.Length Mod intWmoji) Then
+        Dim intGyousu As Integer = str.Length \ intWmoji
+        If str.Length Mod intWmoji <> 0 Then
             intGyousu = intGyousu + 1
         End If
 
         Dim output As Integer = intGyousu * intWmoji
         ' An empty line still takes one full row.
-        If CBool(0) = output Then
+        If output = 0 Then
             output = intWmoji
         End If
         Return output
@@ -454,7 +453,7 @@ errproc:
     End Function
     Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown, TextBox2.KeyDown
 
-        If CBool(1) = (e.KeyCode = Keys.A) AndAlso e.Control = True Then
+        If e.KeyCode = Keys.A AndAlso e.Control = True Then
             Dim txtn As TextBox = DirectCast(sender, TextBox)
             txtn.SelectAll()
         End If
