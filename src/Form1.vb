@@ -101,8 +101,8 @@ Public Class Form1
     Private Function checkLineMusi(ByVal str As String, ByVal strTargetReg As String) As Boolean
         Dim isHit As Boolean = False
         ' An empty entry, such as an empty field or a trailing comma, is no pattern and skips nothing.
-        For Each str2 As String In strTargetReg.Split(",")
-            If str2 <> "" AndAlso checkRegHit(str, str2) = True Then
+        For Each strPattern As String In strTargetReg.Split(",")
+            If strPattern <> "" AndAlso checkRegHit(str, strPattern) = True Then
                 isHit = True
             Else
                 '何もしない
@@ -145,7 +145,7 @@ Public Class Form1
         Label3.Text = "完了しました。"
         Button1.Enabled = True
     End Sub
-    Private Sub Button1_Click_shori(ByRef obj As SetProgressValueDelegate)
+    Private Sub Button1_Click_shori(ByRef setProgress As SetProgressValueDelegate)
         On Error GoTo errproc
         Dim intCnt As Integer = 0
         ResetStart()
@@ -156,7 +156,7 @@ Public Class Form1
 
             ' Invoke waits until the UI thread has shown the count; every piece is counted,
             ' skipped ones included.
-            Me.Invoke(obj, intCnt)
+            Me.Invoke(setProgress, intCnt)
 
             Line = Line.Replace(vbLf, "")
             If checkLineMusi(Line, OnUiThread(txtLineMusi, Function(txt) txt.Text)) = True Then
