@@ -81,10 +81,10 @@ Public Class comCls1
             varlngx = vntMsint
         End If
 
-        Dim varBbb As Long
+        Dim varDummy As Long
         ' Millisecond is 0 to 999, so 1 to 1000 values are thrown away before the result is drawn.
         For i As Long = 0 To varlngx
-            varBbb = Rnd()
+            varDummy = Rnd()
         Next
 
         ' Rnd is below 1, so a positive intOver gives 0 to intOver - 1.
@@ -197,7 +197,7 @@ Public Class comCls1
             End If
         Next
 
-        Return enc.GetString(buff.ToArray(), 0, buff.Count)
+        Return enc.GetString(buff)
 
     End Function
 
@@ -210,18 +210,18 @@ Public Class comCls1
     Public Shared Function GetIni(ByVal ApName As String, ByVal KeyName As String, _
                            ByVal Defaults As String, Optional ByVal Filename As String = "") As String
 
-        Dim poInf1 As Long
-        Dim poInf2 As String
+        Dim lngLen As Long
+        Dim strBuff As String
         Dim vntWk As String
         If Filename = "" Then Filename = pstrIniFilePath
         '指定された情報をINIファイルから取得する
-        poInf2 = Space(255)
+        strBuff = Space(255)
         ' The ANSI entry point is called, so text goes through the system code page. A missing
         ' section or key yields Defaults.
-        poInf1 = (GetPrivateProfileString(ApName, KeyName, Defaults, poInf2, Len(poInf2), Filename))
+        lngLen = GetPrivateProfileString(ApName, KeyName, Defaults, strBuff, Len(strBuff), Filename)
         ' The API always writes a terminating Chr(0) within the buffer, so this keeps exactly the
         ' returned text. A value longer than 254 characters comes back cut to 254.
-        vntWk = Left(poInf2, InStr(poInf2, Chr(0)) - 1)
+        vntWk = Left(strBuff, InStr(strBuff, Chr(0)) - 1)
 
         GetIni = vntWk
     End Function
@@ -240,7 +240,7 @@ Public Class comCls1
         If Filename = "" Then Filename = pstrIniFilePath
         Dim myret As Integer
         ' A Nothing KeyName removes the whole section, and a Nothing Param removes the key.
-        myret = (WritePrivateProfileString(ApName, KeyName, Param, Filename))
+        myret = WritePrivateProfileString(ApName, KeyName, Param, Filename)
 
     End Sub
 
